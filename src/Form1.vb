@@ -188,7 +188,7 @@ Public Class Form1
         LocFile = False     'assume not using a *.loc file
 
         ' Only a path ending in lowercase ".loc", with at least one character before it, selects
-        ' the LOC parser. LocFile is set only here, from the path loaded at startup.
+        ' the LOC parser. TextBox1_TextChanged applies the same rule to a path chosen later.
         If Len(GPXPath) > 4 Then
             If Microsoft.VisualBasic.Right(GPXPath, 4) = ".loc" Then
                 LocFile = True
@@ -1011,9 +1011,9 @@ Public Class Form1
             Exit Sub
         End If
 
-        ' The appended backslash lets SourcePath & name form a path. The text box is not updated.
-        If Microsoft.VisualBasic.Right(SourcePath, 1) <> "\" Then SourcePath = SourcePath & "\"
-        If Microsoft.VisualBasic.Right(DestPath, 1) <> "\" Then DestPath = DestPath & "\"
+        ' The appended separator lets SourcePath & name form a path. The text box is not updated.
+        If Microsoft.VisualBasic.Right(SourcePath, 1) <> Path.DirectorySeparatorChar Then SourcePath = SourcePath & Path.DirectorySeparatorChar
+        If Microsoft.VisualBasic.Right(DestPath, 1) <> Path.DirectorySeparatorChar Then DestPath = DestPath & Path.DirectorySeparatorChar
         If My.Computer.FileSystem.FileExists(GPXPath) = False Then
             MsgBox("GPX file - '" & GPXPath & "' not found.")
             Exit Sub
@@ -1088,6 +1088,8 @@ Public Class Form1
 
     Private Sub TextBox2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox2.TextChanged
         SourcePath = TextBox2.Text
+        ' Without separate folders, DestPath follows the source folder.
+        If CheckBox1.Checked = False Then TextBox3.Text = SourcePath
     End Sub
 
     Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged
@@ -1096,6 +1098,7 @@ Public Class Form1
 
     Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
         GPXPath = TextBox1.Text
+        LocFile = Len(GPXPath) > 4 AndAlso Microsoft.VisualBasic.Right(GPXPath, 4) = ".loc"
     End Sub
 
     Private Sub CheckBox3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox3.CheckedChanged
