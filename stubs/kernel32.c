@@ -100,7 +100,7 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
         if (!next && !*line) break;
         s = section(line, app);
         if (s >= 0 && in && !done) {    /* the key goes at the end of its section */
-            if (string) fprintf(f, "%s=%s\r\n", key, string);
+            fprintf(f, "%s=%s\r\n", key, string);
             done = 1;
         }
         if (s >= 0) in = s;
@@ -110,7 +110,7 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
         }
         for (; blanks; blanks--) fputs("\r\n", f);
         if (in && s < 0 && value_of(line, key)) {
-            if (string && !done) fprintf(f, "%s=%s\r\n", key, string);
+            if (!done) fprintf(f, "%s=%s\r\n", key, string);
             done = 1;
             continue;
         }
@@ -118,7 +118,7 @@ int WritePrivateProfileStringW(const char *app, const char *key, const char *str
     }
     if (f && !done) {
         if (!in) fprintf(f, "[%s]\r\n", app);
-        if (string) fprintf(f, "%s=%s\r\n", key, string);
+        fprintf(f, "%s=%s\r\n", key, string);
     }
     for (; f && blanks; blanks--) fputs("\r\n", f);
     free(text);
