@@ -202,9 +202,10 @@ Public Class Form1
     ''' <summary>
     ''' Writes the GPS version, latitude and longitude with their N/S and E/W refs, altitude 0 and
     ''' the datum into a copy of sname saved as dname. latdata and londata are signed decimal
-    ''' degrees. An empty sname or dname returns without doing anything.
+    ''' degrees. Returns True once dname is saved. An empty sname or dname returns False without
+    ''' doing anything, and an error shows a message and returns False.
     ''' </summary>
-    Sub AddMetaData(ByVal sname As String, ByVal dname As String, ByVal latdata As Double, ByVal londata As Double)
+    Function AddMetaData(ByVal sname As String, ByVal dname As String, ByVal latdata As Double, ByVal londata As Double) As Boolean
 
         Dim propItem As System.Drawing.Imaging.PropertyItem
         Dim propItems() As System.Drawing.Imaging.PropertyItem
@@ -215,15 +216,15 @@ Public Class Form1
         Dim byteTemp8 As Byte()
         Dim bytedate As Byte()
         Dim bytetime As Byte()
-        Dim newImage As Image
+        Dim newImage As Image = Nothing
         Dim jpgDateExif As Byte()
         Dim jpgTimeOriginalExif As Byte()
         Dim Troll As Integer
         Dim TrollFlag1 As Boolean
         Dim TrollFlag2 As Boolean
 
-        If sname = "" Then Exit Sub
-        If dname = "" Then Exit Sub
+        If sname = "" Then Return False
+        If dname = "" Then Return False
 
         Try
             ' The Bitmap keeps sname open until Dispose. For that reason dname must differ from
@@ -290,7 +291,7 @@ Public Class Form1
             ' PropertyItem has no public constructor, so an existing item is reused as a template
             ' and its Id, Type, Len and Value are overwritten. The image must already carry at
             ' least one property item. With none, propItems(0) throws IndexOutOfRangeException,
-            ' which the ArgumentException handler does not catch, so it reaches the caller.
+            ' which the handler below reports like any other error.
             propItem = propItems(0) 'use the first one to build the changes to the image
 
             ' The four bytes 2,2,0,0 read as GPS version 2.2.0.0.
@@ -466,12 +467,15 @@ Public Class Form1
             ' Releases the hold on sname. Button4 deletes or replaces the source file right after
             ' this call and depends on that.
             newImage.Dispose()                      ' frees the memory
+            Return True
 
-        Catch ex As ArgumentException
+        Catch ex As Exception
+            If newImage IsNot Nothing Then newImage.Dispose()
             MessageBox.Show("There was an error. Make sure the path to the image file is valid.")
+            Return False
         End Try
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' This is a plain text scan, not an XML parser. Within each &lt;wpt it looks for lat, then
@@ -997,7 +1001,7 @@ Public Class Form1
     ''' tagged into DestPath as name.jpg.tmp. The source is then deleted if asked, any older
     ''' DestPath copy is removed, and the .tmp file takes the original name. Without separate
     ''' folders, DestPath equals SourcePath and the source is always deleted, so the tagged copy
-    ''' replaces the original.
+    ''' replaces the original. A file that AddMetaData cannot tag is left as it is.
     ''' </summary>
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         'start GPS Process
@@ -1056,21 +1060,22 @@ Public Class Form1
                 NewPath = DestPath & GPXFileName & ".tmp"
 
                 'add metadata to file
-                AddMetaData(SourceFilePath, NewPath, GPSData(t).Lat, GPSData(t).Lon)
-                'post processing tasks
-                If CheckBox2.Checked Or CheckBox1.Checked = False Then 'delete the source files
+                If AddMetaData(SourceFilePath, NewPath, GPSData(t).Lat, GPSData(t).Lon) Then
+                    'post processing tasks
+                    If CheckBox2.Checked Or CheckBox1.Checked = False Then 'delete the source files
 
-                    My.Computer.FileSystem.DeleteFile(SourceFilePath)
+                        My.Computer.FileSystem.DeleteFile(SourceFilePath)
+                    End If
+
+                    ' RenameFile fails when the target exists, so an earlier copy in DestPath is
+                    ' removed first.
+                    If My.Computer.FileSystem.FileExists(DestPath & GPXFileName) Then
+                        My.Computer.FileSystem.DeleteFile(DestPath & GPXFileName)
+                    End If
+
+                    ' RenameFile takes only the new name, so the file stays in DestPath.
+                    My.Computer.FileSystem.RenameFile(NewPath, GPXFileName) 'rename and file ext.
                 End If
-
-                ' RenameFile fails when the target exists, so an earlier copy in DestPath is
-                ' removed first.
-                If My.Computer.FileSystem.FileExists(DestPath & GPXFileName) Then
-                    My.Computer.FileSystem.DeleteFile(DestPath & GPXFileName)
-                End If
-
-                ' RenameFile takes only the new name, so the file stays in DestPath.
-                My.Computer.FileSystem.RenameFile(NewPath, GPXFileName) 'rename and file ext.
 
                 GPXFileName = Dir() 'look for next file
             Loop

@@ -30,10 +30,13 @@ Public Class AddGpsDataTests
         Assert.Equal({"GC1AAA_1.jpg", "GC1AAA_2.jpg", "GC1BBB.jpg"}, FileNames(Path.Combine(job, "dst")))
         Assert.Equal({"OTHER.jpg"}, FileNames(Path.Combine(job, "src")))
 
+        ' A matching file that is no image is reported and kept, and the run goes on.
         job = MakeJob()
+        File.WriteAllText(Path.Combine(job, "src", "GC1AAA_bad.jpg"), "not a picture")
         form.CheckBox1.Checked = False
         Assert.Equal("Processing Complete.", Run(form, job, "wp.gpx"))
-        Assert.Equal({"GC1AAA_1.jpg", "GC1AAA_2.jpg", "GC1BBB.jpg", "OTHER.jpg"}, FileNames(Path.Combine(job, "src")))
+        Assert.Equal({"GC1AAA_1.jpg", "GC1AAA_2.jpg", "GC1AAA_bad.jpg", "GC1BBB.jpg", "OTHER.jpg"}, FileNames(Path.Combine(job, "src")))
+        Assert.Equal("not a picture", File.ReadAllText(Path.Combine(job, "src", "GC1AAA_bad.jpg")))
         Assert.NotEqual(File.ReadAllBytes("camera.jpg"), File.ReadAllBytes(Path.Combine(job, "src", "GC1BBB.jpg")))
         Assert.Empty(FileNames(Path.Combine(job, "dst")))
         form.Close()
