@@ -219,9 +219,8 @@ Public Class Form1
         Dim newImage As Image = Nothing
         Dim jpgDateExif As Byte()
         Dim jpgTimeOriginalExif As Byte()
-        Dim Troll As Integer
-        Dim TrollFlag1 As Boolean
-        Dim TrollFlag2 As Boolean
+        Dim ExifVersionFound As Boolean
+        Dim FlashpixVersionFound As Boolean
 
         If sname = "" Then Return False
         If dname = "" Then Return False
@@ -232,9 +231,8 @@ Public Class Form1
             newImage = New Bitmap(sname)    'the original file opened into an Image class object
             'read all of the existing property items so we can add to them
             propItems = newImage.PropertyItems
-            Troll = 0
-            TrollFlag1 = False
-            TrollFlag2 = False
+            ExifVersionFound = False
+            FlashpixVersionFound = False
 
             ' Only tags that are missing from the file are added, so values already present are
             ' kept.
@@ -242,13 +240,13 @@ Public Class Form1
                 'check if these Garmin specific data items are already loaded
                 For Each propItem In propItems
                     ' 36864 is 0x9000 and 40960 is 0xA000, the ids written below.
-                    If propItem.Id = 36864 Then TrollFlag1 = True
-                    If propItem.Id = 40960 Then TrollFlag2 = True
+                    If propItem.Id = 36864 Then ExifVersionFound = True
+                    If propItem.Id = 40960 Then FlashpixVersionFound = True
                 Next
 
                 propItem = propItems(0) 'use the first one to build the changes to the image
 
-                If TrollFlag1 = False Then
+                If ExifVersionFound = False Then
 
                     'add the Exif version
                     ReDim jpgTimeOriginalExif(0 To 3)
@@ -267,7 +265,7 @@ Public Class Form1
                     newImage.SetPropertyItem(propItem)
                 End If
 
-                If TrollFlag2 = False Then
+                If FlashpixVersionFound = False Then
                     'add the FlashPix version
                     ReDim jpgDateExif(0 To 3)
 
