@@ -209,16 +209,14 @@ Public Class Form1
 
         Dim propItem As System.Drawing.Imaging.PropertyItem
         Dim propItems() As System.Drawing.Imaging.PropertyItem
-        Dim byteAltitudeRef As Byte()
-        Dim bytePhotoDirRef As Byte()
+        Dim byteGPSVersion As Byte()
+        Dim byteLatitudeRef As Byte()
         Dim byteTemp4 As Byte()
         Dim byteTemp2 As Byte()
         Dim byteTemp8 As Byte()
-        Dim bytedate As Byte()
-        Dim bytetime As Byte()
         Dim newImage As Image = Nothing
-        Dim jpgDateExif As Byte()
-        Dim jpgTimeOriginalExif As Byte()
+        Dim byteFlashpixVersion As Byte()
+        Dim byteExifVersion As Byte()
         Dim ExifVersionFound As Boolean
         Dim FlashpixVersionFound As Boolean
 
@@ -249,37 +247,35 @@ Public Class Form1
                 If ExifVersionFound = False Then
 
                     'add the Exif version
-                    ReDim jpgTimeOriginalExif(0 To 3)
-                    jpgTimeOriginalExif(0) = &H30 '0
-                    jpgTimeOriginalExif(1) = &H32 '2
-                    jpgTimeOriginalExif(2) = &H32 '2
-                    jpgTimeOriginalExif(3) = &H30 '0
+                    ReDim byteExifVersion(0 To 3)
+                    byteExifVersion(0) = &H30 '0
+                    byteExifVersion(1) = &H32 '2
+                    byteExifVersion(2) = &H32 '2
+                    byteExifVersion(3) = &H30 '0
 
-                    bytetime = jpgTimeOriginalExif
                     propItem.Id = 36864
                     'Id = 36864 (0x9000) = ExifVersion "0220"
                     propItem.Type = 7       'undefined
                     propItem.Len = 4        '4 bytes long
-                    propItem.Value = bytetime
+                    propItem.Value = byteExifVersion
 
                     newImage.SetPropertyItem(propItem)
                 End If
 
                 If FlashpixVersionFound = False Then
                     'add the FlashPix version
-                    ReDim jpgDateExif(0 To 3)
+                    ReDim byteFlashpixVersion(0 To 3)
 
-                    jpgDateExif(0) = &H30 '0
-                    jpgDateExif(1) = &H31 '1
-                    jpgDateExif(2) = &H30 '0
-                    jpgDateExif(3) = &H30 '0
+                    byteFlashpixVersion(0) = &H30 '0
+                    byteFlashpixVersion(1) = &H31 '1
+                    byteFlashpixVersion(2) = &H30 '0
+                    byteFlashpixVersion(3) = &H30 '0
 
-                    bytedate = jpgDateExif
                     propItem.Id = 40960
                     'Id = 40960 (0xA000) = FlashpixVersion "0100"
                     propItem.Type = 7       'undefined
                     propItem.Len = 4        '4 bytes long
-                    propItem.Value = bytedate
+                    propItem.Value = byteFlashpixVersion
 
                     newImage.SetPropertyItem(propItem)
                 End If
@@ -293,35 +289,35 @@ Public Class Form1
             propItem = propItems(0) 'use the first one to build the changes to the image
 
             ' The four bytes 2,2,0,0 read as GPS version 2.2.0.0.
-            ReDim byteAltitudeRef(0 To 3)
-            byteAltitudeRef(0) = &H2 '2
-            byteAltitudeRef(1) = &H2 '2
-            byteAltitudeRef(2) = &H0 '0
-            byteAltitudeRef(3) = &H0 '0
+            ReDim byteGPSVersion(0 To 3)
+            byteGPSVersion(0) = &H2 '2
+            byteGPSVersion(1) = &H2 '2
+            byteGPSVersion(2) = &H0 '0
+            byteGPSVersion(3) = &H0 '0
 
             propItem.Id = 0
             'Id = 0x0000  GPS tag version
             'check exif standard for this value and the fields details
             propItem.Type = 1       '1 byte unsigned integer
             propItem.Len = 4        '4 characters long
-            propItem.Value = byteAltitudeRef
+            propItem.Value = byteGPSVersion
             newImage.SetPropertyItem(propItem)
 
-            ReDim bytePhotoDirRef(0 To 1)
+            ReDim byteLatitudeRef(0 To 1)
             ' The second byte stays 0 as the ASCII terminator, and Len 2 counts it.
-            bytePhotoDirRef(0) = &H0 '0
-            bytePhotoDirRef(1) = &H0 '0
+            byteLatitudeRef(0) = &H0 '0
+            byteLatitudeRef(1) = &H0 '0
             propItem.Id = 1
             '0x0001  GPSLatitudeRef
             propItem.Type = 2       '2 character string
             propItem.Len = 2        '2 characters long
             ' A latitude of exactly zero is written as north.
             If latdata < 0 Then
-                bytePhotoDirRef(0) = &H53 '"S"
+                byteLatitudeRef(0) = &H53 '"S"
             Else
-                bytePhotoDirRef(0) = &H4E '"N"
+                byteLatitudeRef(0) = &H4E '"N"
             End If
-            propItem.Value = bytePhotoDirRef
+            propItem.Value = byteLatitudeRef
             newImage.SetPropertyItem(propItem)
 
             ReDim byteTemp4(0 To 23)
@@ -441,22 +437,22 @@ Public Class Form1
 
             newImage.SetPropertyItem(propItem)
 
-            Dim bytechar3 As Byte()                 '7 bytes for 6 characters
+            Dim byteMapDatum As Byte()              '7 bytes for 6 characters
 
-            ReDim bytechar3(0 To 6)                 '...7 bytes needed for 6 chars. pad the 7th byte with a 0 at the end.
-            bytechar3(0) = &H57                     '"W"
-            bytechar3(1) = &H47                     '"G"
-            bytechar3(2) = &H53                     '"S"
-            bytechar3(3) = &H2D                     '"-"
-            bytechar3(4) = &H38                     '"8"
-            bytechar3(5) = &H34                     '"4"
-            bytechar3(6) = &H0                      ' null terminator
+            ReDim byteMapDatum(0 To 6)              '...7 bytes needed for 6 chars. pad the 7th byte with a 0 at the end.
+            byteMapDatum(0) = &H57                  '"W"
+            byteMapDatum(1) = &H47                  '"G"
+            byteMapDatum(2) = &H53                  '"S"
+            byteMapDatum(3) = &H2D                  '"-"
+            byteMapDatum(4) = &H38                  '"8"
+            byteMapDatum(5) = &H34                  '"4"
+            byteMapDatum(6) = &H0                   ' null terminator
 
             propItem.Id = &H12                      '18
             'Id = 0x0012  GPSMapDatum    "WGS-84"
             propItem.Type = 2                       '2 character string
             propItem.Len = 7                        '7 charaters (6 + null terminator)
-            propItem.Value = bytechar3
+            propItem.Value = byteMapDatum
             newImage.SetPropertyItem(propItem)
 
             ' Save with no format argument uses the image's raw format, so the ".tmp" name from
