@@ -2,7 +2,7 @@ Imports System.IO
 
 Public Class Form1
     ''' <summary>
-    ''' Matches the upper bound of GPSData, whose indices 1..5000 hold the waypoints.
+    ''' The upper bound of GPSData, whose indices 1..5000 hold the waypoints.
     ''' </summary>
     Private Const MaxWaypoint As Integer = 5000
 
@@ -23,9 +23,9 @@ Public Class Form1
     Private GPXPath As String           'GPX file containing the waypoints
 
     ''' <summary>
-    ''' The bounds are 0 To 5000. Slot 0 is never filled, and readers use 1..GPSDataCnt.
+    ''' The bounds are 0 To MaxWaypoint. Slot 0 is never filled, and readers use 1..GPSDataCnt.
     ''' </summary>
-    Dim GPSData(5000) As GPXInfo        'data read from GPX file
+    Dim GPSData(MaxWaypoint) As GPXInfo 'data read from GPX file
     Public GPSDataCnt As Integer        'qty of items in GPS data (starts at 1)
 
     Private LocFile As Boolean          '*.loc file being used
